@@ -86,10 +86,8 @@ Partial Class LinkOtherSystemReports_Report_BZB_Redeem
         Dim strAppPath As String = Request.PhysicalApplicationPath
         Dim strFileName As String = "Language01.xml"
         Dim intPageID As Integer = 200
-        Dim strLang As String
 
         If Session("LangID") Is Nothing Then Session("LangID") = 1
-        strLang = "lang" & Session("LangID").ToString
         dtLangData = POSBackOfficeReport.BackOfficeReport.GetLanguageDataTable(strAppPath, strFileName, intPageID, 1)
     End Sub
 
