@@ -43,7 +43,7 @@ Partial Class LinkOtherSystemReports_Report_BZB_Redeem
 
                 'GetList of language data in one page into datatable object
                 dtLangDefault = getProp.GetLangData(999, 2, -1, Request)
-                SetLangaugeDataTable()
+                SetLanguageDataTable()
 
                 If Not (Page.IsPostBack) Then
                     SetTextInLabel()
@@ -82,7 +82,7 @@ Partial Class LinkOtherSystemReports_Report_BZB_Redeem
         BackOfficeSettingSQL.BackOfficeSettingWebUtil.SetDisplayYearCombo(cboRangeEndYear, dtLangDefault, langID, strCultureString)
     End Sub
 
-    Private Sub SetLangaugeDataTable()
+    Private Sub SetLanguageDataTable()
         Dim strAppPath As String = Request.PhysicalApplicationPath
         Dim strFileName As String = "Language01.xml"
         Dim intPageID As Integer = 200
